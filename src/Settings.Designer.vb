@@ -25,9 +25,9 @@ Namespace My
     Friend Module MySettingsProperty
         
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
-        Friend ReadOnly Property Settings() As Global.Settings
+        Friend ReadOnly Property Settings() As Global.SampleControls.VB.Settings
             Get
-                Return Global.Settings.Default
+                Return Global.SampleControls.VB.Settings.Default
             End Get
         End Property
     End Module
