@@ -187,7 +187,7 @@ Public Class HeadlineListEx
     End Function 'CreateHeadlineRow
 
     '* load state
-    Protected Overridable Sub LoadViewState(ByVal savedState As Object)
+    Protected Overrides Sub LoadViewState(ByVal savedState As Object)
         If savedState IsNot Nothing Then
             ' The state is a Pair of (base state, Items state) and must match SaveViewState.
             Dim myState As Pair = CType(savedState, Pair)
@@ -200,7 +200,7 @@ Public Class HeadlineListEx
     End Sub
 
     '* save state
-    Protected Overridable Function SaveViewState() As Object
+    Protected Overrides Function SaveViewState() As Object
         Dim baseState As Object = MyBase.SaveViewState()
         ' Items.SaveViewState always returns a Pair, so a Pair is always saved here.
         Dim SaveiState As Object = Me.Items.SaveViewState()

@@ -27,7 +27,7 @@ Public Class LabelTextBox
         End Set
     End Property
 
-    Protected Overridable Sub CreateChildControls()
+    Protected Overrides Sub CreateChildControls()
         ' This prevents duplicate children if the hierarchy is rebuilt.
         Me.Controls.Clear()
         CreateControlHierarchy()
