@@ -31,14 +31,14 @@ Public Class Headline
     ''' Restores the expanded flag written by SaveControlState. A null state leaves the flag
     ''' unchanged.
     ''' </summary>
-    Protected Overridable Sub LoadControlState(ByVal savedState As Object)
+    Protected Overrides Sub LoadControlState(ByVal savedState As Object)
         If savedState Is Nothing Then
         Else
             _textDisplayed = DirectCast(savedState, Boolean)
         End If
     End Sub
 
-    Protected Overridable Function SaveControlState() As Object
+    Protected Overrides Function SaveControlState() As Object
         ' Saved as a boxed Boolean, which is what the DirectCast in LoadControlState expects.
         Return _textDisplayed
     End Function
@@ -50,7 +50,7 @@ Public Class Headline
     ''' Only a CommandEventArgs named "Click", which is the name set on the expand button, is
     ''' handled. Every other event returns False.
     ''' </summary>
-    Protected Overridable Function OnBubbleEvent(ByVal sender As Object, ByVal e As EventArgs) As Boolean
+    Protected Overrides Function OnBubbleEvent(ByVal sender As Object, ByVal e As EventArgs) As Boolean
         Dim handled As Boolean = False
         If (TypeOf e Is CommandEventArgs) Then
             Dim ce As CommandEventArgs = DirectCast(e, CommandEventArgs)
@@ -220,7 +220,7 @@ Public Class Headline
     End Property
 
     '* load state
-    Protected Overridable Sub LoadViewState(ByVal savedState As Object)
+    Protected Overrides Sub LoadViewState(ByVal savedState As Object)
         ' The state is a Pair of (base view state, DataItem state) and must match the order used
         ' in SaveViewState.
         If savedState IsNot Nothing Then
@@ -234,7 +234,7 @@ Public Class Headline
     End Sub
 
     '* save state
-    Protected Overridable Function SaveViewState() As Object
+    Protected Overrides Function SaveViewState() As Object
         Dim baseState As Object = MyBase.SaveViewState()
         ' HeadlineItem.SaveViewState always returns a Pair, so a Pair is always saved here.
         Dim DataiState As Object = Me.Dataitem.SaveViewState()
@@ -248,7 +248,7 @@ Public Class Headline
     End Function
 
     '* call the base class's method and register control
-    Protected Overridable Overloads Sub OnInit(ByVal e As EventArgs)
+    Protected Overrides Sub OnInit(ByVal e As EventArgs)
         MyBase.OnInit(e)
         ' Without this registration the expanded flag kept in control state would not round-trip
         ' across postbacks.
@@ -265,7 +265,7 @@ Public Class Headline
     End Sub
 
     '* make sure controls have been created yet and call PrepareControlForRendering() method
-    Protected Overridable Overloads Sub Render(ByVal output As HtmlTextWriter)
+    Protected Overrides Sub Render(ByVal output As HtmlTextWriter)
         ' The children are marked stale before EnsureChildControls, so the table is not reused
         ' from before a Click changed the expanded state.
         ChildControlsCreated = False
@@ -319,7 +319,7 @@ Public Class Headline
     End Sub
 
     '* reset the control collection so as not to save view state
-    Protected Overridable Overloads Sub CreateChildControls()
+    Protected Overrides Sub CreateChildControls()
         Controls.Clear()
         CreateControlHierarchy()
         ' The rebuilt children must not pick up view state left over from the children that were
