@@ -350,6 +350,8 @@ Public Class Headline
 
     '* the first row contains the title and button
     Private Sub PopulateRow1(ByVal row As TableRow)
+        ' the hierarchy is built more than once a request, so each build counts from the title cell
+        _colSpan = 1
         If Not String.IsNullOrEmpty(IconUrl) Then
             Dim iconCell As New TableCell()
             row.Cells.Add(iconCell)
