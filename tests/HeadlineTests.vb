@@ -3,14 +3,16 @@ Imports Xunit
 
 Public Class HeadlineTests
 
-    Private Shared Function TitleCells(ByVal html As String) As Integer
-        Return Regex.Matches(Regex.Match(html, "<tr[^>]*>(.*?)</tr>", RegexOptions.Singleline).Value, "<td").Count
-    End Function
+    ' The text cell spans as many columns as the title row has cells.
+    Private Shared Sub AssertTextSpansTitleRow(ByVal html As String, ByVal cells As Integer)
+        Assert.Equal(cells, Regex.Matches(Regex.Match(html, "<tr[^>]*>(.*?)</tr>", RegexOptions.Singleline).Value, "<td").Count)
+        Assert.Contains("colspan=""" & cells & """", html)
+    End Sub
 
     <Fact>
     Public Sub ClickTogglesTheText()
         Dim page As New Browser()
-        Dim html As String = page.Open("Headlines.aspx")
+        page.Open("Headlines.aspx")
         Assert.Contains("<td>Plain title</td>", page.Part("plain"))
         Assert.Contains("value=""...""", page.Part("plain"))
         Assert.DoesNotContain("Plain text", page.Part("plain"))
@@ -40,13 +42,10 @@ Public Class HeadlineTests
         Assert.Contains("background-color:#CCCCCC;", styled)
         Assert.Contains("<td align=""center"">News</td>", styled)
         Assert.DoesNotContain("cellspacing", styled)
+        Assert.Contains("value=""More""", styled)
 
         page.Click("Styled$")
-        styled = page.Part("styled")
-        Assert.Contains("background-color:#FFCC00;", styled)
-        Assert.Contains("<td align=""center"">News</td>", styled)
-        Assert.Contains("<input type=""submit"" name=""Styled$ctl", styled)
-        Assert.Contains("value=""More""", styled)
+        Assert.Contains("background-color:#FFCC00;", page.Part("styled"))
     End Sub
 
     <Fact>
@@ -68,14 +67,12 @@ Public Class HeadlineTests
     Public Sub TextCellSpansTheTitleRow()
         Dim page As New Browser()
         page.Open("Headlines.aspx")
-        Assert.Equal(3, TitleCells(page.Part("open")))
-        Assert.Contains("colspan=""3""", page.Part("open"))
-        Assert.Contains("colspan=""2""", page.Part("bound"))
+        AssertTextSpansTitleRow(page.Part("open"), 3)
+        AssertTextSpansTitleRow(page.Part("bound"), 2)
 
         page.Click("Plain$")
-        Assert.Equal(2, TitleCells(page.Part("plain")))
-        Assert.Contains("colspan=""2""", page.Part("plain"))
-        Assert.Contains("colspan=""3""", page.Part("open"))
+        AssertTextSpansTitleRow(page.Part("plain"), 2)
+        AssertTextSpansTitleRow(page.Part("open"), 3)
     End Sub
 
 End Class

@@ -19,10 +19,6 @@ Public Class Runner
         request.Done.WaitOne()
         Return output.ToString()
     End Function
-
-    Public Overrides Function InitializeLifetimeService() As Object
-        Return Nothing
-    End Function
 End Class
 
 ''' <summary>
