@@ -257,6 +257,7 @@ Public Class Headline
 
     '* load default control state
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
+        MyBase.OnLoad(e)
         ' On the first request the expanded state starts from ShowText. On a postback it comes
         ' from control state, so ShowText cannot undo a user's toggle.
         If Not Page.IsPostBack Then

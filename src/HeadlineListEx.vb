@@ -92,8 +92,10 @@ Public Class HeadlineListEx
         '* create the SampleControls
         '* data bind here if necessary
         If dataBinding Then
-            ' Bound records are appended after any existing Items, including those declared in
-            ' markup.
+            ' Bound records are appended after the Items declared in markup, and replace the
+            ' records of an earlier binding, whose count is kept in BoundCount.
+            Dim declared As Integer = Items.Count - CInt(If(ViewState("BoundCount"), 0))
+            Items.RemoveRange(declared, Items.Count - declared)
             Dim textItem, titleItem As String
 
             textItem = DataTextField
@@ -118,6 +120,7 @@ Public Class HeadlineListEx
                     Items.Add(headLineitem)
                 Loop
             End If
+            ViewState("BoundCount") = Items.Count - declared
         End If
 
         Dim table As New Table()

@@ -67,10 +67,10 @@ Public Class TextBoxLabel
     ''' </summary>
     ''' <param name="writer">Writer receiving the markup</param>
     Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
-        ' The input is named by ClientID, and this is the key its posted value arrives under.
+        ' The input is named by UniqueID, the key the page looks its posted value up by.
         ' Only this string is written, so the WebControl's own tag and style attributes are
         ' not rendered.
-        Dim htmlToWrite As String = String.Format("<span>{0}</span><input name='{2}' type='text' value='{1}'>", Me.Title, HttpUtility.HtmlEncode(Me.Text), HttpUtility.HtmlEncode(Me.ClientID))
+        Dim htmlToWrite As String = String.Format("<span>{0}</span><input name='{2}' type='text' value='{1}'>", HttpUtility.HtmlEncode(Me.Title), HttpUtility.HtmlEncode(Me.Text), HttpUtility.HtmlEncode(Me.UniqueID))
         writer.Write(htmlToWrite)
     End Sub
 

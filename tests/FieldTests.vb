@@ -6,10 +6,12 @@ Public Class FieldTests
     Public Sub TextBoxLabelKeepsWhatIsPosted()
         Dim page As New Browser()
         page.Open("Fields.aspx")
-        Assert.Equal("<span>Your name</span><input name='Name' type='text' value='Ann'>", page.Part("name"))
+        Assert.Equal("<span>Name &amp; city</span><input name='Name' type='text' value='Ann'>", page.Part("name"))
 
-        page.Post("Name", "Bob & Co")
+        ' Inside a user control the input is named by the UniqueID that the page posts back to.
+        page.Post("Name", "Bob & Co", "Inner$City", "Bergen")
         Assert.Contains("value='Bob &amp; Co'", page.Part("name"))
+        Assert.Contains("name='Inner$City' type='text' value='Bergen'", page.Part("inner"))
         ' The same value again leaves Text as it was.
         page.Post()
         Assert.Contains("value='Bob &amp; Co'", page.Part("name"))

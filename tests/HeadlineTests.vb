@@ -55,6 +55,8 @@ Public Class HeadlineTests
         Assert.Contains("<td>First title</td>", page.Part("bound"))
         Assert.Contains("First text", page.Part("bound"))
         Assert.Contains("<td>Fixed title</td>", page.Part("fixed"))
+        ' The Headline's own Load event fires.
+        Assert.Contains("<td>Set on Load</td>", page.Part("loading"))
 
         page.Click("Fixed$")
         Assert.Contains("<td>First title</td>", page.Part("bound"))

@@ -18,6 +18,8 @@ Public Class ListTests
 
         Assert.Equal(rows, Titles(page.Post()))
         Assert.Equal("created 0;created 1;created 2;", page.Part("events"))
+        ' Binding again replaces the bound rows and keeps the declared one.
+        Assert.Equal(rows, Titles(page.Post("Rebind", "1")))
 
         page.Click("List$", 1)
         Assert.Equal(rows, Titles(page.Html))

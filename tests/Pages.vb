@@ -26,14 +26,18 @@ Public Class HeadlinesPage
         Fired.Text &= DirectCast(sender, Control).ID & " BeingClosed=" & e.BeingClosed & ";"
     End Sub
 
+    Protected Sub Loaded(ByVal sender As Object, ByVal e As EventArgs)
+        DirectCast(sender, Headline).Title = "Set on Load"
+    End Sub
+
     Public Shared Function Records() As Object()
         Return New Object() {New With {.Name = "First title", .Summary = "First text"}, New With {.Name = "Second title", .Summary = "Second text"}}
     End Function
 End Class
 
 ''' <summary>
-''' Code behind Site/List.aspx: binds the records on the first request and writes the row events
-''' into the Fired literal.
+''' Code behind Site/List.aspx: binds the records on the first request, and again on a postback
+''' that sends Rebind, and writes the row events into the Fired literal.
 ''' </summary>
 Public Class ListPage
     Inherits Page
@@ -43,7 +47,7 @@ Public Class ListPage
 
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         MyBase.OnLoad(e)
-        If Not IsPostBack Then
+        If Not IsPostBack OrElse Request.Form("Rebind") IsNot Nothing Then
             List.DataSource = HeadlinesPage.Records()
             List.DataBind()
         End If

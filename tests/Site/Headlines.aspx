@@ -7,5 +7,6 @@
 </sc:Headline></div>
 <div id="bound"><sc:Headline ID="Bound" runat="server" DataTitleField="Name" DataTextField="Summary" ShowText="True" /></div>
 <div id="fixed"><sc:Headline ID="Fixed" runat="server" Title="Fixed title" DataTitleField="Name" DataTextField="Summary" /></div>
+<div id="loading"><sc:Headline ID="Loading" runat="server" OnLoad="Loaded" /></div>
 <div id="events"><asp:Literal ID="Fired" runat="server" EnableViewState="false" /></div>
 </form></body></html>

@@ -1,0 +1,2 @@
+<%@ Control %>
+<sc:TextBoxLabel ID="City" runat="server" Title="City" Text="Oslo" />
