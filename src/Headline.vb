@@ -32,8 +32,7 @@ Public Class Headline
     ''' unchanged.
     ''' </summary>
     Protected Overrides Sub LoadControlState(ByVal savedState As Object)
-        If savedState Is Nothing Then
-        Else
+        If savedState IsNot Nothing Then
             _textDisplayed = DirectCast(savedState, Boolean)
         End If
     End Sub
@@ -237,13 +236,13 @@ Public Class Headline
     Protected Overrides Function SaveViewState() As Object
         Dim baseState As Object = MyBase.SaveViewState()
         ' HeadlineItem.SaveViewState always returns a Pair, so a Pair is always saved here.
-        Dim DataiState As Object = Me.Dataitem.SaveViewState()
+        Dim dataItemState As Object = Me.DataItem.SaveViewState()
 
 
-        If baseState Is Nothing And DataiState Is Nothing Then
+        If baseState Is Nothing And dataItemState Is Nothing Then
             Return Nothing
         Else
-            Return New Pair(baseState, DataiState)
+            Return New Pair(baseState, dataItemState)
         End If
     End Function
 
