@@ -34,7 +34,7 @@ Public Class HeadlineListEx
 
                 ' A collection created after tracking has started must begin tracking itself.
                 If Me.IsTrackingViewState Then
-                    CType(_items, IStateManager).TrackViewState()
+                    _items.TrackViewState()
                 End If
             End If
 
@@ -96,10 +96,10 @@ Public Class HeadlineListEx
             ' records of an earlier binding, whose count is kept in BoundCount.
             Dim declared As Integer = Items.Count - CInt(If(ViewState("BoundCount"), 0))
             Items.RemoveRange(declared, Items.Count - declared)
-            Dim textItem, titleItem As String
+            Dim textField, titleField As String
 
-            textItem = DataTextField
-            titleItem = DataTitleField
+            textField = DataTextField
+            titleField = DataTitleField
 
             '* set the datasource items
             If Not (dataSource Is Nothing) Then
@@ -109,15 +109,15 @@ Public Class HeadlineListEx
                 Dim e As IEnumerator = dataSource.GetEnumerator()
                 Do While e.MoveNext
                     Dim headline As Object = e.Current
-                    Dim headLineitem = New HeadlineItem()
+                    Dim headlineItem = New HeadlineItem()
 
                     '* Evaluate the field and set the property
-                    headLineitem.Text = DataBinder.GetPropertyValue(headline, textItem, Nothing)
+                    headlineItem.Text = DataBinder.GetPropertyValue(headline, textField, Nothing)
                     ' Each field is read as a string, and the same field names apply to every
                     ' record.
-                    headLineitem.Title = DataBinder.GetPropertyValue(headline, titleItem, Nothing)
+                    headlineItem.Title = DataBinder.GetPropertyValue(headline, titleField, Nothing)
                     '* add the item via the Items property
-                    Items.Add(headLineitem)
+                    Items.Add(headlineItem)
                 Loop
             End If
             ViewState("BoundCount") = Items.Count - declared
@@ -171,19 +171,19 @@ Public Class HeadlineListEx
         t.Rows.Add(row)
 
         If dataBinding Then
-            Dim dab As New HeadlineRowEventArgs()
+            Dim boundArgs As New HeadlineRowEventArgs()
             row.DataItem = dataItem
             ' set the properties on the control
             Dim h As Headline = CType(cell1.Controls(0), Headline)
             h.Text = dataItem.Text
             h.Title = dataItem.Title
 
-            dab.DataItem = dataItem
-            dab.RowIndex = index
-            dab.RowType = rowType
-            dab.Item = row
+            boundArgs.DataItem = dataItem
+            boundArgs.RowIndex = index
+            boundArgs.RowType = rowType
+            boundArgs.Item = row
 
-            RaiseEvent HeadlineRowDataBound(Me, dab)
+            RaiseEvent HeadlineRowDataBound(Me, boundArgs)
         End If
 
         Return row
@@ -206,12 +206,12 @@ Public Class HeadlineListEx
     Protected Overrides Function SaveViewState() As Object
         Dim baseState As Object = MyBase.SaveViewState()
         ' Items.SaveViewState always returns a Pair, so a Pair is always saved here.
-        Dim SaveiState As Object = Me.Items.SaveViewState()
+        Dim itemsState As Object = Me.Items.SaveViewState()
 
-        If baseState Is Nothing And SaveiState Is Nothing Then
+        If baseState Is Nothing And itemsState Is Nothing Then
             Return Nothing
         End If
 
-        Return New Pair(baseState, SaveiState)
+        Return New Pair(baseState, itemsState)
     End Function
 End Class
