@@ -35,20 +35,19 @@ Public Class HyperLinkItemCollection
         End If
 
         ' Any state that is not a Triplet throws an InvalidCastException.
-        Dim array As Triplet = DirectCast(state, Triplet)
+        Dim triplet As Triplet = DirectCast(state, Triplet)
         ' Loading replaces the contents instead of appending to them.
         Clear()
-        ' The slots are First = Url, Second = Text, Third = Tooltip, matching SaveViewState. A
-        ' String() saved there casts to Object() through array covariance.
-        Dim items() As Object = DirectCast(array.First, Object())
-        Dim links() As String = DirectCast(array.Second, String())
-        Dim tooltips() As String = DirectCast(array.Third, String())
+        ' The slots are First = Url, Second = Text, Third = Tooltip, matching SaveViewState.
+        Dim urls() As String = DirectCast(triplet.First, String())
+        Dim texts() As String = DirectCast(triplet.Second, String())
+        Dim tooltips() As String = DirectCast(triplet.Third, String())
 
         ' The loop is bounded by the URL array, so the text and tooltip arrays must be at least as
         ' long.
-        For i As Integer = 0 To items.Length - 1
+        For i As Integer = 0 To urls.Length - 1
             ' The constructor takes the URL first, then text, then tooltip.
-            Add(New HyperLinkItem(CStr(items(i)), links(i), tooltips(i)))
+            Add(New HyperLinkItem(urls(i), texts(i), tooltips(i)))
         Next i
     End Sub
 
@@ -68,17 +67,17 @@ Public Class HyperLinkItemCollection
         ' When Count is 0, the upper bound is -1 and the arrays are empty, so an empty list still
         ' saves a Triplet and reloads as empty.
         Dim tooltips(cnt - 1) As String
-        Dim links(cnt - 1) As String
-        Dim items(cnt - 1) As String
+        Dim texts(cnt - 1) As String
+        Dim urls(cnt - 1) As String
 
         For i As Integer = 0 To cnt - 1
             tooltips(i) = Me(i).Tooltip
-            links(i) = Me(i).Text
-            items(i) = Me(i).Url
+            texts(i) = Me(i).Text
+            urls(i) = Me(i).Url
         Next i
 
         ' The slot order must stay in step with LoadViewState.
-        Return New Triplet(items, links, tooltips)
+        Return New Triplet(urls, texts, tooltips)
     End Function
 
     ''' <summary>
